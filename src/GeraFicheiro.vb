@@ -229,14 +229,14 @@ Public Module GeraFicheiro
         ListaErros.Add(e.Message)
 
         Linha = Reader.LineNumber
-        LinhaInicio = Linha
+        LinhaInicio = 0
 
         If Linha - 30 >= 0 Then
             LinhaInicio = Linha - 30
         End If
 
         ' The file is read again for every error.
-        TextoXML = File.ReadAllLines(CaminhoXML)
+        TextoXML = File.ReadAllLines(CaminhoXML, System.Text.Encoding.GetEncoding("ISO-8859-1"))
 
         TMP = ""
 
