@@ -16,7 +16,8 @@ Namespace ISIS
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.233"),  _
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="urn:/schemas.edu.pt/misi/services"),  _
-     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Runtime.Serialization.DataContractAttribute([Namespace]:="urn:/schemas.edu.pt/misi/services")>  _
     Public Class AuthenticationToken
         Inherits Object
         Implements System.ComponentModel.INotifyPropertyChanged
@@ -31,7 +32,8 @@ Namespace ISIS
         ''' Order fixes the element sequence, with userID before passwordHash. IsNullable writes
         ''' Nothing as a nil element instead of omitting it.
         ''' </summary>
-        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true, Order:=0)>  _
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true, Order:=0),  _
+         System.Runtime.Serialization.DataMemberAttribute(Order:=0)>  _
         Public Property userID() As String
             Get
                 Return Me.userIDField
@@ -42,7 +44,8 @@ Namespace ISIS
             End Set
         End Property
         
-        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true, Order:=1)>  _
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true, Order:=1),  _
+         System.Runtime.Serialization.DataMemberAttribute(Order:=1)>  _
         Public Property passwordHash() As String
             Get
                 Return Me.passwordHashField
