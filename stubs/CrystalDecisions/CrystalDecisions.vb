@@ -80,7 +80,7 @@ Namespace CrystalDecisions.Windows.Forms
 
         Private Shared Sub Escreve(ByVal Rel As CrystalReports.Engine.ReportDocument, ByVal Texto As StringBuilder)
             For Each Formula In Rel.DataDefinition.FormulaFields
-                Texto.AppendLine(Formula.Key & " = " & Formula.Value.Text)
+                Texto.Append(Formula.Key & " = " & Formula.Value.Text & vbCrLf)
             Next
             For Each Sub1 In Rel.Subreports
                 Escreve(Sub1, Texto)
@@ -88,7 +88,7 @@ Namespace CrystalDecisions.Windows.Forms
             For Each Tabela In Rel.Database.Tables
                 If Tabela.Dados Is Nothing Then Continue For
                 For Each Linha As DataRow In Tabela.Dados.Rows
-                    Texto.AppendLine(String.Join(" | ", Linha.ItemArray))
+                    Texto.Append(String.Join(" | ", Linha.ItemArray) & vbCrLf)
                 Next
             Next
         End Sub
