@@ -392,8 +392,17 @@ Public Module EscolaPrivada
 
 
     Public Function ContratoAssociacao(ByVal IDEscola As Integer, ByVal AnoEconomico As Integer, ByVal AnoLectivo As Integer, ByVal DataInicio As Date, ByVal DataFim As Date) As XElement
+        Dim nsDefault As XNamespace = ""
+        Dim TAG As New XElement(nsDefault + "ContratoAssociacao")
 
-        Return Nothing
+        TAG.Add(CentrosRecursos(IDEscola))
+        TAG.Add(AccoesFormacao(IDEscola, True, DataInicio, DataFim))
+        TAG.Add(AccoesFormacao(IDEscola, False, DataInicio, DataFim))
+        TAG.Add(Actividades(IDEscola, DataInicio, DataFim))
+        TAG.Add(MapaApuramento(IDEscola, AnoEconomico, Environment.UserName))
+        TAG.Add(TurmasAbrangidas(IDEscola, AnoLectivo))
+
+        Return TAG
 
     End Function
 

@@ -23,6 +23,13 @@ Module Dados
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
     End Function
 
+    ''' <summary>The XML inside an exported zip, opened with the export's password.</summary>
+    Function LeZip(ByVal Ficheiro As String) As XElement
+        Dim Destino As String = PastaNova()
+        Zip.DeCompress(Ficheiro, Destino, "<PASSWORD>")
+        Return XElement.Load(Path.Combine(Destino, "EP_401234_2025.xml"))
+    End Function
+
     Function Exporta(ByVal Pasta As String, ByVal VersaoWeb As Boolean, ByVal SoGerarFicheiro As Boolean) As Dictionary(Of Integer, List(Of String))
         Dim Esquemas As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Schemas")
         Return GeraFicheiro.Gerar(1, "Colégio do Exemplo", Pasta, Path.Combine(Esquemas, "Estrutura.xsd"), Path.Combine(Esquemas, "TiposGlobais.xsd"),

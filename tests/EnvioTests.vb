@@ -13,7 +13,6 @@ Public Class EnvioTests
     <Fact>
     Public Sub EnviaOZipAoMisi()
         Dim Recebidos As String = PastaNova()
-        Dim Destino As String = PastaNova()
         Dim Servico As ServicoUpload = Inicia(Recebidos, "<USER_ID>")
         Dados.Usa(Dados.Exemplo())
         Try
@@ -21,8 +20,7 @@ Public Class EnvioTests
 
             Assert.Equal({1}, Resposta.Keys)
             Assert.Empty(Resposta(1))
-            Zip.DeCompress(Directory.GetFiles(Recebidos).Single(), Destino, "<PASSWORD>")
-            Assert.Equal("Colégio do Exemplo", XElement.Load(Path.Combine(Destino, "EP_401234_2025.xml")).Descendants("NomeEscola").Single().Value)
+            Assert.Equal("Colégio do Exemplo", LeZip(Directory.GetFiles(Recebidos).Single()).Descendants("NomeEscola").Single().Value)
         Finally
             Servico.Para()
         End Try

@@ -6,7 +6,6 @@ Public Class GerarTests
     <Fact>
     Public Sub ExportaOZipComOXmlDosAlunos()
         Dim Pasta As String = PastaNova()
-        Dim Destino As String = PastaNova()
         Dados.Usa(Dados.Exemplo())
 
         Dim Resposta = Dados.Exporta(Pasta, True, True)
@@ -14,8 +13,7 @@ Public Class GerarTests
         Assert.Equal({2}, Resposta.Keys)
         Assert.Equal(Pasta & "\EP_401234_2025.zip", Resposta(2).Single())
         Assert.False(File.Exists(Path.Combine(Pasta, "EP_401234_2025.xml")))
-        Zip.DeCompress(Resposta(2)(0), Destino, "<PASSWORD>")
-        Dim Nomes = XElement.Load(Path.Combine(Destino, "EP_401234_2025.xml")).Descendants("Nome").Select(Function(N) N.Value)
+        Dim Nomes = LeZip(Resposta(2)(0)).Descendants("Nome").Select(Function(N) N.Value)
         Assert.Equal({"Ana Sousa", "Bruno Lima", "Carla Mendes"}, Nomes)
     End Sub
 
