@@ -14,7 +14,7 @@ Namespace Reports
             Dim Cabecalho As New ReportDocument
             Dim Rodape As New ReportDocument
 
-            Database.Tables.Add(New Table("Erros"))
+            Database.Tables.Add(New Table)
             Cabecalho.DataDefinition.FormulaFields.Add("NomeEscola", New FormulaFieldDefinition)
             Rodape.DataDefinition.FormulaFields.Add("NomeMod", New FormulaFieldDefinition)
             Subreports.Add(Cabecalho)

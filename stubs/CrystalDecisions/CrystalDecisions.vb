@@ -18,12 +18,7 @@ Namespace CrystalDecisions.CrystalReports.Engine
     End Class
 
     Public Class Table
-        Public ReadOnly Name As String
         Public Dados As DataTable
-
-        Public Sub New(ByVal Nome As String)
-            Name = Nome
-        End Sub
 
         Public Sub SetDataSource(ByVal Fonte As DataTable)
             Dados = Fonte
@@ -45,8 +40,6 @@ Namespace CrystalDecisions.Windows.Forms
 
     Public Enum ToolPanelViewType
         None
-        GroupTree
-        ParameterPanel
     End Enum
 
     Public Class CrystalReportViewer

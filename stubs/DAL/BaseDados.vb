@@ -32,8 +32,9 @@ Namespace InovarProfissionalDAL.DAL
 
         ''' <summary>The rows of the table; none when the file has no such table.</summary>
         Public Function Linhas(ByVal Tabela As String) As IEnumerable(Of DataRow)
-            If Not Abre().Tables.Contains(Tabela) Then Return New DataRow() {}
-            Return Abre().Tables(Tabela).Rows.Cast(Of DataRow)()
+            Dim Base As DataSet = Abre()
+            If Not Base.Tables.Contains(Tabela) Then Return New DataRow() {}
+            Return Base.Tables(Tabela).Rows.Cast(Of DataRow)()
         End Function
 
         ''' <summary>The rows of the table whose column holds the value.</summary>
