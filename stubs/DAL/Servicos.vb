@@ -10,9 +10,11 @@ Namespace InovarProfissionalDAL.DAL
         ''' <summary>The students enrolled in the school's classes of that year up to the cut-off date.</summary>
         Public Function DaListaAlunosParaExportacaoMISI(ByVal IDEscola As Integer, ByVal AnoLectivo As Integer, ByVal DataMaxima As String) As List(Of DTODadosAlunoMISI)
             Return Carrega(Of DTODadosAlunoMISI)(Linhas("DTODadosAlunoMISI").Where(
-                Function(L) Texto(Linha("Turma", Texto(L, "PK_Turma")), "Fk_Escola") = CStr(IDEscola) AndAlso
-                            Texto(Linha("Turma", Texto(L, "PK_Turma")), "AnoLectivo") = CStr(AnoLectivo) AndAlso
-                            Data(Texto(Linha("Matricula", Texto(L, "PK_Matricula")), "Data_Matricula")) <= Data(DataMaxima)))
+                Function(L)
+                    Dim Turma As DataRow = Linha("Turma", Texto(L, "PK_Turma"))
+                    Return Texto(Turma, "Fk_Escola") = CStr(IDEscola) AndAlso Texto(Turma, "AnoLectivo") = CStr(AnoLectivo) AndAlso
+                           Data(Texto(Linha("Matricula", Texto(L, "PK_Matricula")), "Data_Matricula")) <= Data(DataMaxima)
+                End Function))
         End Function
 
         ''' <summary>The student's enrolments in the course of that class.</summary>
