@@ -76,9 +76,12 @@ Public Module GeraFicheiro
         CaminhoXML = Caminho & "\" & NomeFicheiro
         Documento.Save(CaminhoXML)
 
-        ValidaXSDVersao2(CaminhoXML, FichStruct, FichGlobalTypes)
-        ' Closing the reader releases the XML file so it can be deleted or zipped afterwards.
-        Reader.Close()
+        Try
+            ValidaXSDVersao2(CaminhoXML, FichStruct, FichGlobalTypes)
+        Finally
+            ' Closing the reader releases the XML file so it can be deleted or zipped afterwards.
+            Reader.Close()
+        End Try
 
         ' Any validation error deletes the XML and returns before zipping.
         If ListaErros.Count <> 0 Then
@@ -269,8 +272,13 @@ Public Module GeraFicheiro
         Dim myschemaExtrato As XmlSchema = New XmlSchema()
         Dim myschemaGlobal As XmlSchema = New XmlSchema()
 
-        myschemaExtrato = XmlSchema.Read(Extrato, New ValidationEventHandler(AddressOf ValidacaoXSD))
-        myschemaGlobal = XmlSchema.Read([Global], New ValidationEventHandler(AddressOf ValidacaoXSD))
+        Try
+            myschemaExtrato = XmlSchema.Read(Extrato, New ValidationEventHandler(AddressOf ValidacaoXSD))
+            myschemaGlobal = XmlSchema.Read([Global], New ValidationEventHandler(AddressOf ValidacaoXSD))
+        Finally
+            Extrato.Close()
+            [Global].Close()
+        End Try
 
         settings = New XmlReaderSettings
         settings.ValidationType = ValidationType.Schema
