@@ -19,14 +19,18 @@ Public Class Zip
         If ((Not String.IsNullOrEmpty(password))) Then
             zipFile.Password = password
         End If
-        For Each zipEntry As ZipEntry In zipFile
-            zipInputStream = zipFile.GetInputStream(zipEntry)
-            ExtractFile(zipInputStream, zipEntry, targetPath)
-        Next
-        If (zipInputStream IsNot Nothing) Then
-            zipInputStream.Dispose()
-        End If
-        zipFile.Close()
+        Try
+            For Each zipEntry As ZipEntry In zipFile
+                zipInputStream = zipFile.GetInputStream(zipEntry)
+                ExtractFile(zipInputStream, zipEntry, targetPath)
+                zipInputStream.Dispose()
+            Next
+        Finally
+            If (zipInputStream IsNot Nothing) Then
+                zipInputStream.Dispose()
+            End If
+            zipFile.Close()
+        End Try
     End Sub
 
     Public Shared Sub DeCompress(ByVal zipFilePath As String, ByVal targetPath As String)
@@ -108,31 +112,38 @@ Public Class Zip
         Dim CaminhoZip As String = Caminho & "\" & NomeZip
 
         Dim strmZipOutputStream As ZipOutputStream = New ZipOutputStream(File.Create(CaminhoZip))
+        Dim strmvFile As FileStream = Nothing
 
-        strmZipOutputStream.SetLevel(9)
-        strmZipOutputStream.Password = Password
+        Try
+            strmZipOutputStream.SetLevel(9)
+            strmZipOutputStream.Password = Password
 
-        Dim CaminhoFicheiro As String = Caminho & "\" & NomeFicheiro
+            Dim CaminhoFicheiro As String = Caminho & "\" & NomeFicheiro
 
-        'Compress the file by adding it to the stream
-        Dim strmvFile As FileStream = File.OpenRead(CaminhoFicheiro)
+            'Compress the file by adding it to the stream
+            strmvFile = File.OpenRead(CaminhoFicheiro)
 
-        ' An upper index of Length-1 gives exactly Length bytes, and an empty file gives a
-        ' zero-length array.
-        Dim abyBuffer(strmvFile.Length - 1) As Byte
-        strmvFile.Read(abyBuffer, 0, abyBuffer.Length)
+            ' An upper index of Length-1 gives exactly Length bytes, and an empty file gives a
+            ' zero-length array.
+            Dim abyBuffer(strmvFile.Length - 1) As Byte
+            strmvFile.Read(abyBuffer, 0, abyBuffer.Length)
 
-        Dim objZipEntry As ZipEntry = New ZipEntry(Path.GetFileName(CaminhoFicheiro))
+            Dim objZipEntry As ZipEntry = New ZipEntry(Path.GetFileName(CaminhoFicheiro))
 
-        objZipEntry.DateTime = DateTime.Now
-        objZipEntry.Size = strmvFile.Length
-        strmvFile.Close()
+            objZipEntry.DateTime = DateTime.Now
+            objZipEntry.Size = strmvFile.Length
+            strmvFile.Close()
 
-        strmZipOutputStream.PutNextEntry(objZipEntry)
-        strmZipOutputStream.Write(abyBuffer, 0, abyBuffer.Length)
+            strmZipOutputStream.PutNextEntry(objZipEntry)
+            strmZipOutputStream.Write(abyBuffer, 0, abyBuffer.Length)
 
-        strmZipOutputStream.Finish()
-        strmZipOutputStream.Close()
+            strmZipOutputStream.Finish()
+        Finally
+            If (strmvFile IsNot Nothing) Then
+                strmvFile.Close()
+            End If
+            strmZipOutputStream.Close()
+        End Try
 
         Return True
     End Function
