@@ -48,12 +48,13 @@ Public Class frmErrosXML
         dtTMP.AcceptChanges()
 
         Relatorio.Database.Tables(0).SetDataSource(dtTMP)
-        ' The single quotes make the name a string literal in the formula.
-        Relatorio.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeEscola").Text = "'" & NomeEscola & "'"
+        ' The single quotes make the name a string literal in the formula; a quote inside it is doubled.
+        Relatorio.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeEscola").Text = "'" & Replace(NomeEscola, "'", "''") & "'"
         Relatorio.Subreports.Item(1).DataDefinition.FormulaFields.Item("NomeMod").Text = "'Mod. P064'"
 
         frmImp.CRPV.ReportSource = Relatorio
         frmImp.ShowDialog()
+        Relatorio.Dispose()
 
         Me.Cursor = Cursors.Default
     End Sub

@@ -8,6 +8,8 @@ Imports System.Text
 Namespace CrystalDecisions.CrystalReports.Engine
 
     Public Class ReportDocument
+        Inherits System.ComponentModel.Component
+
         Public ReadOnly Database As New Database
         Public ReadOnly Subreports As New List(Of ReportDocument)
         Public ReadOnly DataDefinition As New DataDefinition
