@@ -416,10 +416,10 @@ Public Module Aluno
                         End If
                     End If
 
-                    Dim iE1 As New XElement(nsSchema.GetName("SituacaoActual"))
-                    iE1.Add(New XAttribute(nsSchema.GetName("DataAnotacao"), UtilXml.FormataData(dataalteracaosituacao)))
-                    iE1.Add(CodMISINovaSituacaoMatricula)
-                    situacaoActual = iE1
+                    Dim elemento As New XElement(nsSchema.GetName("SituacaoActual"))
+                    elemento.Add(New XAttribute(nsSchema.GetName("DataAnotacao"), UtilXml.FormataData(dataalteracaosituacao)))
+                    elemento.Add(CodMISINovaSituacaoMatricula)
+                    situacaoActual = elemento
 
                 Else
 
@@ -431,19 +431,19 @@ Public Module Aluno
                         DataAntecipadaMatricula = DtHoje.Date()
                     End If
 
-                    Dim iE1 As New XElement(nsSchema.GetName("SituacaoActual"))
-                    iE1.Add(New XAttribute(nsSchema.GetName("DataAnotacao"), UtilXml.FormataData(DataAntecipadaMatricula)))
-                    iE1.Add("1")
-                    situacaoActual = iE1
+                    Dim elemento As New XElement(nsSchema.GetName("SituacaoActual"))
+                    elemento.Add(New XAttribute(nsSchema.GetName("DataAnotacao"), UtilXml.FormataData(DataAntecipadaMatricula)))
+                    elemento.Add("1")
+                    situacaoActual = elemento
 
                 End If
 
             ' Status 6 is written without a DataAnotacao attribute, unlike every other status.
             Case 6
 
-                Dim iE1 As New XElement(nsSchema.GetName("SituacaoActual"))
-                iE1.Add("6")
-                situacaoActual = iE1
+                Dim elemento As New XElement(nsSchema.GetName("SituacaoActual"))
+                elemento.Add("6")
+                situacaoActual = elemento
 
             Case 7
 
@@ -453,10 +453,10 @@ Public Module Aluno
                     DataAntecipadaMatricula = DtHoje.Date()
                 End If
 
-                Dim iE1 As New XElement(nsSchema.GetName("SituacaoActual"))
-                iE1.Add(New XAttribute(nsSchema.GetName("DataAnotacao"), UtilXml.FormataData(DataAntecipadaMatricula)))
-                iE1.Add("7")
-                situacaoActual = iE1
+                Dim elemento As New XElement(nsSchema.GetName("SituacaoActual"))
+                elemento.Add(New XAttribute(nsSchema.GetName("DataAnotacao"), UtilXml.FormataData(DataAntecipadaMatricula)))
+                elemento.Add("7")
+                situacaoActual = elemento
 
             Case 8
 
@@ -466,17 +466,17 @@ Public Module Aluno
                     DataAntecipadaMatricula = DtHoje.Date()
                 End If
 
-                Dim iE1 As New XElement(nsSchema.GetName("SituacaoActual"))
-                iE1.Add(New XAttribute(nsSchema.GetName("DataAnotacao"), UtilXml.FormataData(DataAntecipadaMatricula)))
-                iE1.Add("8")
-                situacaoActual = iE1
+                Dim elemento As New XElement(nsSchema.GetName("SituacaoActual"))
+                elemento.Add(New XAttribute(nsSchema.GetName("DataAnotacao"), UtilXml.FormataData(DataAntecipadaMatricula)))
+                elemento.Add("8")
+                situacaoActual = elemento
 
                 ' For a transfer, field 3 goes into the Destino attribute and field 2 becomes the
                 ' element's text.
-                iE1 = New XElement(nsSchema.GetName("TransferidoPara"))
-                iE1.Add(New XAttribute(nsSchema.GetName("Destino"), DadosSituacaoMatriculas(3)))
-                iE1.Add(DadosSituacaoMatriculas(2))
-                TransferidoPara = iE1
+                elemento = New XElement(nsSchema.GetName("TransferidoPara"))
+                elemento.Add(New XAttribute(nsSchema.GetName("Destino"), DadosSituacaoMatriculas(3)))
+                elemento.Add(DadosSituacaoMatriculas(2))
+                TransferidoPara = elemento
 
             Case 9
 
@@ -486,10 +486,10 @@ Public Module Aluno
                     DataAntecipadaMatricula = DtHoje.Date()
                 End If
 
-                Dim iE1 As New XElement(nsSchema.GetName("SituacaoActual"))
-                iE1.Add(New XAttribute(nsSchema.GetName("DataAnotacao"), UtilXml.FormataData(DataAntecipadaMatricula)))
-                iE1.Add("9")
-                situacaoActual = iE1
+                Dim elemento As New XElement(nsSchema.GetName("SituacaoActual"))
+                elemento.Add(New XAttribute(nsSchema.GetName("DataAnotacao"), UtilXml.FormataData(DataAntecipadaMatricula)))
+                elemento.Add("9")
+                situacaoActual = elemento
 
         End Select
 
@@ -632,29 +632,29 @@ Public Module Aluno
 
             For Each disc As DALDTOs.DTODisciplinasTurma In item.Lista_Disciplinas
 
-                Dim aD As New XElement(dsl)
-                aD.Add(disc.NomeExtenso)
+                Dim elementoDisciplina As New XElement(dsl)
+                elementoDisciplina.Add(disc.NomeExtenso)
 
-                disciplinas.Add(aD)
+                disciplinas.Add(elementoDisciplina)
 
             Next
 
 
-            Dim xe As New XElement(tur)
-            xe.Add(New XAttribute(tup, "true"))
+            Dim elementoTurma As New XElement(tur)
+            elementoTurma.Add(New XAttribute(tup, "true"))
 
-            Dim ix As New XElement(idt)
-            ix.Add(item.Turma_ID)
-            xe.Add(ix)
+            Dim elementoTurmaID As New XElement(idt)
+            elementoTurmaID.Add(item.Turma_ID)
+            elementoTurma.Add(elementoTurmaID)
 
-            Dim iY As New XElement(cme)
-            iY.Add(item.Contrato_ME)
-            xe.Add(iY)
+            Dim elementoContratoME As New XElement(cme)
+            elementoContratoME.Add(item.Contrato_ME)
+            elementoTurma.Add(elementoContratoME)
 
-            xe.Add(disciplinas)
+            elementoTurma.Add(disciplinas)
 
 
-            list.Add(xe)
+            list.Add(elementoTurma)
 
         Next
 
