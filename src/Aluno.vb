@@ -427,8 +427,7 @@ Public Module Aluno
                     ' An empty annotation date falls back to today's date, so DataAnotacao is
                     ' never empty. Cases 7, 8 and 9 repeat this rule.
                     If DataAntecipadaMatricula = "" Then
-                        Dim DtHoje As Date = Date.Now()
-                        DataAntecipadaMatricula = DtHoje.Date()
+                        DataAntecipadaMatricula = Date.Today
                     End If
 
                     Dim elemento As New XElement(nsSchema.GetName("SituacaoActual"))
@@ -449,8 +448,7 @@ Public Module Aluno
 
                 DataAntecipadaMatricula = DadosSituacaoMatriculas(1)
                 If DataAntecipadaMatricula = "" Then
-                    Dim DtHoje As Date = Date.Now()
-                    DataAntecipadaMatricula = DtHoje.Date()
+                    DataAntecipadaMatricula = Date.Today
                 End If
 
                 Dim elemento As New XElement(nsSchema.GetName("SituacaoActual"))
@@ -462,8 +460,7 @@ Public Module Aluno
 
                 DataAntecipadaMatricula = DadosSituacaoMatriculas(1)
                 If DataAntecipadaMatricula = "" Then
-                    Dim DtHoje As Date = Date.Now()
-                    DataAntecipadaMatricula = DtHoje.Date()
+                    DataAntecipadaMatricula = Date.Today
                 End If
 
                 Dim elemento As New XElement(nsSchema.GetName("SituacaoActual"))
@@ -482,8 +479,7 @@ Public Module Aluno
 
                 DataAntecipadaMatricula = DadosSituacaoMatriculas(1)
                 If DataAntecipadaMatricula = "" Then
-                    Dim DtHoje As Date = Date.Now()
-                    DataAntecipadaMatricula = DtHoje.Date()
+                    DataAntecipadaMatricula = Date.Today
                 End If
 
                 Dim elemento As New XElement(nsSchema.GetName("SituacaoActual"))

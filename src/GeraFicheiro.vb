@@ -269,8 +269,8 @@ Public Module GeraFicheiro
         Dim settings As XmlReaderSettings
         Dim Extrato As New StreamReader(FichStruct)
         Dim [Global] As New StreamReader(FichGlobalTypes)
-        Dim myschemaExtrato As XmlSchema = New XmlSchema()
-        Dim myschemaGlobal As XmlSchema = New XmlSchema()
+        Dim myschemaExtrato As XmlSchema
+        Dim myschemaGlobal As XmlSchema
 
         Try
             myschemaExtrato = XmlSchema.Read(Extrato, New ValidationEventHandler(AddressOf ValidacaoXSD))
