@@ -451,8 +451,7 @@ Public Module EscolaPrivada
             TAGIntermedia2 = New XElement(TAG_Funcionamento)
             TAGIntermedia2.Add(CRecursoEdu.Funcionamento_Recurso)
             TAG.Add(TAGIntermedia2)
-            TAGIntermedia = TAG
-            Lista.Add(TAGIntermedia)
+            Lista.Add(TAG)
         Next
 
         ' The CentrosRecEdu wrapper is returned even when the school has no resource centres.
@@ -594,30 +593,27 @@ Public Module EscolaPrivada
         objMapaApuramento = ServicoMisi.DaDadosMapaApuramento(IDEscola, AnoEconomico, UtilizadorLOG)
         TAG = Nothing
 
-        If True Then
-            ' The flags are tested in this order, so NaoTem_Cantina wins over Cantina_Propria,
-            ' which wins over Cantina_Concessionada. If none is set, TAG stays Nothing and no
-            ' Cantina element is returned.
-            If objMapaApuramento.NaoTem_Cantina Then
-                TAGIntermedia = New XElement(TAG_Cantina)
-                TAGIntermedia.Add("0")
-                TAG = TAGIntermedia
-            ElseIf objMapaApuramento.Cantina_Propria Then
-                TAGIntermedia = New XElement(TAG_Cantina)
-                TAGIntermedia.Add("1")
-                TAG = TAGIntermedia
-            ElseIf objMapaApuramento.Cantina_Concessionada Then
-                TAGIntermedia = New XElement(TAG_Cantina)
-                ' Only the concessioned case carries price and meal-count attributes. The element
-                ' text "2" marks that case, just as "0" and "1" mark the other two.
-                TAGIntermedia.Add(New XAttribute(TAG_PrecoRefeicao, UtilXml.ColocaZerosNasCasasDecimais(objMapaApuramento.Preco_Refeicao)))
-                TAGIntermedia.Add(New XAttribute(TAG_NumRefeicoes, objMapaApuramento.Numero_Alunos))
-                TAGIntermedia.Add(New XAttribute(TAG_NumRefeicoesEscalaoA, objMapaApuramento.TotalRefeicoes_EscA))
-                TAGIntermedia.Add(New XAttribute(TAG_NumRefeicoesEscalaoB, objMapaApuramento.TotalRefeicoes_EscB))
-                TAGIntermedia.Add("2")
-                TAG = TAGIntermedia
-            End If
-
+        ' The flags are tested in this order, so NaoTem_Cantina wins over Cantina_Propria,
+        ' which wins over Cantina_Concessionada. If none is set, TAG stays Nothing and no
+        ' Cantina element is returned.
+        If objMapaApuramento.NaoTem_Cantina Then
+            TAGIntermedia = New XElement(TAG_Cantina)
+            TAGIntermedia.Add("0")
+            TAG = TAGIntermedia
+        ElseIf objMapaApuramento.Cantina_Propria Then
+            TAGIntermedia = New XElement(TAG_Cantina)
+            TAGIntermedia.Add("1")
+            TAG = TAGIntermedia
+        ElseIf objMapaApuramento.Cantina_Concessionada Then
+            TAGIntermedia = New XElement(TAG_Cantina)
+            ' Only the concessioned case carries price and meal-count attributes. The element
+            ' text "2" marks that case, just as "0" and "1" mark the other two.
+            TAGIntermedia.Add(New XAttribute(TAG_PrecoRefeicao, UtilXml.ColocaZerosNasCasasDecimais(objMapaApuramento.Preco_Refeicao)))
+            TAGIntermedia.Add(New XAttribute(TAG_NumRefeicoes, objMapaApuramento.Numero_Alunos))
+            TAGIntermedia.Add(New XAttribute(TAG_NumRefeicoesEscalaoA, objMapaApuramento.TotalRefeicoes_EscA))
+            TAGIntermedia.Add(New XAttribute(TAG_NumRefeicoesEscalaoB, objMapaApuramento.TotalRefeicoes_EscB))
+            TAGIntermedia.Add("2")
+            TAG = TAGIntermedia
         End If
 
 
